@@ -15,7 +15,7 @@ Public Class FormMain
     InitializeAsync()
     '初期ページを開きます
     Me.WebMain.Source = New System.Uri(UrlTopPage)
-    Me.WebAds.Source = New System.Uri("https://www.toolmaker.example/Version/Vaccine/TopPage_Ads.htm")
+    Me.WebAds.Source = New System.Uri(URL_ADS)
     'レジストリー情報をロードします
     Program.LoadInit()
   End Sub
@@ -160,9 +160,10 @@ Public Class FormMain
   Private Sub Text_TextChanged(sender As Object, e As EventArgs) _
  Handles TextLink.TextChanged, TextVenueName.TextChanged, TextTicketNumber.TextChanged, TextPW.TextChanged
     Dim tbox As TextBox = CType(sender, TextBox)
-    ' Assigning Text raises TextChanged again, so this only settles once CorrectSecurityCode
-    ' returns its input unchanged.
-    tbox.Text = MyStr.CorrectSecurityCode(CType(sender, TextBox).Text)
+    ' Assigning Text raises TextChanged again (under Mono even when the text is the same), so
+    ' the text is assigned only when CorrectSecurityCode changed it.
+    Dim Txt As String = MyStr.CorrectSecurityCode(CType(sender, TextBox).Text)
+    If tbox.Text <> Txt Then tbox.Text = Txt
   End Sub
 
   ''' <summary>

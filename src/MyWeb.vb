@@ -981,12 +981,12 @@ L0:
 
                     Do While Left(en, 3) = "../"
 
-                        Dir = Path.GetDirectoryName(Dir)
+                        Dir = IO.Path.GetDirectoryName(Dir)
                         en = Right(en, Len(en) - 3)
 
                     Loop
 
-                    en = Path.GetDirectoryName(Dir) & "/" & If(Left(en, 1) <> "/", en, Right(en, Len(en) - 1))
+                    en = IO.Path.GetDirectoryName(Dir) & "/" & If(Left(en, 1) <> "/", en, Right(en, Len(en) - 1))
 
                 End If
 
@@ -2853,7 +2853,7 @@ L120:
         ' Weekday with Sunday first gives 1 to 7, and *3-2 picks a three-letter slice.
         ' Wednesday is 4, giving position 10, "Wed". Month 5 gives position 13, "May". The
         ' offset is always written as +0900, whatever PubDat holds.
-        Htm = Htm & "<pubDate>" & Mid("SunMonTueWedThuFriSat", Weekday(VbefDat, FirstDayOfWeek.Sunday) * 3 - 2, 3) & ", " & MyCom.Get_ReedNum(Day(VbefDat), "0", 2) & " " & Mid("JanFebMarAprMayJunJlyAugSepOctNovDec", Month(VbefDat) * 3 - 2, 3) & " " & Year(VbefDat) & " " & VnaTim & " +0900</pubDate>" & vbCrLf & vbCrLf
+        Htm = Htm & "<pubDate>" & Mid("SunMonTueWedThuFriSat", Weekday(VbefDat, FirstDayOfWeek.Sunday) * 3 - 2, 3) & ", " & MyCom.Get_ReedNum(DateAndTime.Day(VbefDat), "0", 2) & " " & Mid("JanFebMarAprMayJunJlyAugSepOctNovDec", Month(VbefDat) * 3 - 2, 3) & " " & Year(VbefDat) & " " & VnaTim & " +0900</pubDate>" & vbCrLf & vbCrLf
         MyArr.AddStr(NafSrt, Htm)
         ' ItmWk starts as the caller's array. ReDim Preserve below gives ItmWk a new array, so
         ' the caller's Itm keeps its length. Itm must not be Nothing, because UBound is taken
@@ -2926,7 +2926,7 @@ L120:
                 Htm = "<item>" & vbLf
                 Htm = Htm & "<title>" & .Title & "</title>" & vbLf
                 Htm = Htm & "<link>" & .Link & "</link>" & vbLf
-                Htm = Htm & "<pubDate>" & Mid("SunMonTueWedThuFriSat", Weekday(VbefDat, FirstDayOfWeek.Sunday) * 3 - 2, 3) & ", " & MyCom.Get_ReedNum(Day(VbefDat), "0", 2) & " " & Mid("JanFebMarAprMayJunJlyAugSepOctNovDec", Month(VbefDat) * 3 - 2, 3) & " " & Year(VbefDat) & " " & VnaTim & " +0900</pubDate>" & vbLf
+                Htm = Htm & "<pubDate>" & Mid("SunMonTueWedThuFriSat", Weekday(VbefDat, FirstDayOfWeek.Sunday) * 3 - 2, 3) & ", " & MyCom.Get_ReedNum(DateAndTime.Day(VbefDat), "0", 2) & " " & Mid("JanFebMarAprMayJunJlyAugSepOctNovDec", Month(VbefDat) * 3 - 2, 3) & " " & Year(VbefDat) & " " & VnaTim & " +0900</pubDate>" & vbLf
 
                 If .Description <> "" Then
 
