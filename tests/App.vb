@@ -67,7 +67,7 @@ Friend Class App
         Return Text
     End Function
 
-    ''' <summary>Whether the image is the plain colour of the placeholder c.</summary>
+    ''' <summary>The colour of a plain placeholder image.</summary>
     Public Shared Function Colour(Img As Image) As Color
         Return CType(Img, Bitmap).GetPixel(4, 4)
     End Function

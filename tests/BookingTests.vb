@@ -74,4 +74,20 @@ Public Class BookingTests
             Assert.Contains(A.Run(Function() App.Colour(A.Form.ImageListLamp.Images("LAMP_ON"))), Lamps)
         End Using
     End Sub
+    <Fact>
+    Public Sub ALinkThatOpensANewWindowIsKeptOutOfThePane()
+        Using S As New Site, A As New App
+            Dim Asked As Microsoft.Web.WebView2.Core.CoreWebView2NewWindowRequestedEventArgs = Nothing
+            A.Run(Sub()
+                      AddHandler A.Form.WebMain.CoreWebView2.NewWindowRequested, Sub(o, e) Asked = e
+                      A.Form.WebMain.CoreWebView2.Navigate(S.Url)
+                  End Sub)
+            App.Wait(Function() A.Run(Function() A.Form.TsLabelTitle.Text = "[ ログイン ]"))
+            A.Run(Function() A.Form.WebMain.ExecuteScriptAsync("document.getElementById('link_help').click();"))
+            App.Wait(Function() Asked)
+            Assert.Equal(S.Url & "help", Asked.Uri)
+            Assert.True(Asked.Handled)
+            Assert.Equal(S.Url, A.Run(Function() A.Form.WebMain.Source.ToString()))
+        End Using
+    End Sub
 End Class
