@@ -60,8 +60,10 @@ Friend Class App
 
     ''' <summary>Does a on the window's thread and returns the text of the message box it shows, closing it.</summary>
     Public Function Message(a As Action) As String
+        Dim Boxes = Function() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm")
+        Wait(Function() Not Boxes().Any(), 10, "the last message box to go")
         Form.BeginInvoke(a)
-        Dim Box As Form = Wait(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm"), 10)
+        Dim Box As Form = Wait(Function() Boxes().FirstOrDefault(), 10, "a message box")
         Dim Text As String = CStr(Box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Box))
         Run(Sub() Box.Close())
         Return Text
