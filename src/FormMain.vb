@@ -15,7 +15,7 @@ Public Class FormMain
     InitializeAsync()
     '初期ページを開きます
     Me.WebMain.Source = New System.Uri(UrlTopPage)
-    Me.WebAds.Source = New System.Uri(URL_ADS)
+    Me.WebAds.Source = New System.Uri("https://www.toolmaker.example/Version/Vaccine/TopPage_Ads.htm")
     'レジストリー情報をロードします
     Program.LoadInit()
   End Sub

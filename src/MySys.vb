@@ -150,7 +150,16 @@ Friend Module MySys
             curProc.StartInfo.Arguments = Param
             ' Process.Start uses the shell by default here, so FileName may be a document as well
             ' as an executable.
-            curProc.Start()
+            Try
+                curProc.Start()
+            Catch ex As ComponentModel.Win32Exception When Environment.OSVersion.Platform = PlatformID.Unix
+                ' Mono's shell finds xdg-open for a URL or document but never runs it (mono/mono
+                ' issue 19836), so FileName is handed to xdg-open here.
+                curProc.StartInfo.UseShellExecute = False
+                curProc.StartInfo.Arguments = """" & FileName & """"
+                curProc.StartInfo.FileName = "xdg-open"
+                curProc.Start()
+            End Try
         Catch ex As Exception
             If FlgMes = True Then
                 MsgBox(ex.Message, MsgBoxStyle.Critical, "LaunchApplication_by_File アプリケーション起動不可")

@@ -74,6 +74,21 @@ Friend Class App
         Return CType(Img, Bitmap).GetPixel(4, 4)
     End Function
 
+    ''' <summary>Puts a recording xdg-open first on PATH; what it is handed goes into the file returned.</summary>
+    Public Shared Function RecordOutsideBrowser() As String
+        Dim Dir As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "bin-" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(Dir)
+        IO.File.WriteAllText(IO.Path.Combine(Dir, "xdg-open"), "#!/bin/sh" & vbLf & "printf '%s\n' ""$1"" >> ""$0.got""" & vbLf)
+        Process.Start("chmod", "+x " & IO.Path.Combine(Dir, "xdg-open")).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", Dir & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Return IO.Path.Combine(Dir, "xdg-open.got")
+    End Function
+
+    ''' <summary>What the recording xdg-open has been handed, once it has been handed something.</summary>
+    Public Shared Function Handed(Got As String) As String
+        Return Wait(Function() If(IO.File.Exists(Got), IO.File.ReadAllText(Got), Nothing), 10, "xdg-open").Trim()
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Form.IsDisposed Then Form.BeginInvoke(Sub() Form.Close())
         Ended.WaitOne(30000)

@@ -74,8 +74,10 @@ Public Class BookingTests
             Assert.Contains(A.Run(Function() App.Colour(A.Form.ImageListLamp.Images("LAMP_ON"))), Lamps)
         End Using
     End Sub
+
     <Fact>
-    Public Sub ALinkThatOpensANewWindowIsKeptOutOfThePane()
+    Public Sub ALinkThatOpensANewWindowGoesToTheOutsideBrowser()
+        Dim Got As String = App.RecordOutsideBrowser()
         Using S As New Site, A As New App
             Dim Asked As Microsoft.Web.WebView2.Core.CoreWebView2NewWindowRequestedEventArgs = Nothing
             A.Run(Sub()
@@ -87,7 +89,7 @@ Public Class BookingTests
             App.Wait(Function() Asked)
             Assert.Equal(S.Url & "help", Asked.Uri)
             Assert.True(Asked.Handled)
-            Assert.Equal(S.Url, A.Run(Function() A.Form.WebMain.Source.ToString()))
+            Assert.Equal(S.Url & "help", App.Handed(Got))
         End Using
     End Sub
 End Class

@@ -64,10 +64,6 @@ Namespace Microsoft.Web.WebView2.Core
 
   Public Class CoreWebView2NavigationCompletedEventArgs
     Inherits EventArgs
-    Friend Sub New(ok As Boolean)
-      IsSuccess = ok
-    End Sub
-    Public ReadOnly Property IsSuccess As Boolean
   End Class
 
   Public Class CoreWebView2WebMessageReceivedEventArgs

@@ -224,12 +224,6 @@ Namespace Microsoft.Web.WebView2.WinForms
       Act(Sub() driver.ExecuteScript("history.forward()"))
     End Sub
 
-    ''' <summary>Reloads the page (and repaints the control).</summary>
-    Public Shadows Sub Refresh()
-      MyBase.Refresh()
-      Act(Sub() driver.ExecuteScript("location.reload()"))
-    End Sub
-
     Public Sub [Stop]()
       Act(Sub() driver.ExecuteScript("window.stop()"))
     End Sub
@@ -343,7 +337,7 @@ Namespace Microsoft.Web.WebView2.WinForms
 
     Private Sub Completed()
       loading = False
-      RaiseEvent NavigationCompleted(Me, New CoreWebView2NavigationCompletedEventArgs(Not Href.StartsWith("chrome-error:")))
+      RaiseEvent NavigationCompleted(Me, New CoreWebView2NavigationCompletedEventArgs())
     End Sub
 
     Public Sub BeginInit() Implements ISupportInitialize.BeginInit

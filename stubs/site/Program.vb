@@ -56,7 +56,8 @@ Module Program
         ElseIf p = "/login" AndAlso req.HttpMethod = "POST" Then
             Dim form = HttpUtility.ParseQueryString(New StreamReader(req.InputStream, Encoding.UTF8).ReadToEnd(), Encoding.UTF8)
             Dim id = If(form("id"), "").Trim(), birth As String = Nothing
-            If id <> "" AndAlso Tickets.TryGetValue(id, birth) AndAlso birth = If(form("pwd"), "").Trim() Then
+            ' Only those eligible (prio_tgt ticked) may log in.
+            If id <> "" AndAlso Tickets.TryGetValue(id, birth) AndAlso birth = If(form("pwd"), "").Trim() AndAlso form("prio") = "1" Then
                 SyncLock Sessions
                     Sessions(sid) = id
                 End SyncLock
