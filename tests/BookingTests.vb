@@ -20,7 +20,8 @@ Public Class BookingTests
     Public Sub AKnownTicketAndAVenueReachTheVenuesCalendar()
         Using S As New Site, A As New App
             StartNow(A, S, BIRTH, "市民病院")
-            App.Wait(Function() SectionMode = SECTION.FINISH, 60)
+            App.Wait(Function() SectionMode >= SECTION.FINISH, 60)
+            Assert.Equal(SECTION.FINISH, SectionMode)
             Assert.Equal(7, A.Run(Function() A.Form.PBar.Value))
             Assert.StartsWith("カレンダーが表示されました。", A.Run(Function() A.Form.LabelProg.Text))
             App.Wait(Function() A.Run(Function() A.Form.WebMain.Source.AbsolutePath = "/reservation/select"))

@@ -4,7 +4,7 @@ Public Class TimerTests
     <Fact>
     Public Sub TheTimerButtonSwapsItsImageAndStartsNowOnceTheSetTimeHasCome()
         Using A As New App
-            ' The set time is the day's last second: a run that reaches it waits for the next day.
+            ' The set time is the day's last second: a run in the day's last seconds waits for the next day.
             Dim Rest As TimeSpan = Today.AddDays(1) - Now
             If Rest < TimeSpan.FromSeconds(5) Then Thread.Sleep(Rest + TimeSpan.FromMilliseconds(100))
             A.Run(Sub()
