@@ -86,7 +86,11 @@ Public Class FormMain
 
   Private Sub TsComboUrl_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TsComboUrl.KeyDown
     If e.KeyCode = Keys.Enter Then
-      WebMain.CoreWebView2.Navigate(TsComboUrl.Text)
+      Try
+        WebMain.CoreWebView2.Navigate(TsComboUrl.Text)
+      Catch ex As ArgumentException
+        MsgBox("URLが可笑しいです。確認してください。", MsgBoxStyle.Critical)
+      End Try
     End If
   End Sub
 

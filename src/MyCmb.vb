@@ -33,14 +33,13 @@ Module MyCmb
         ' ones.
         sr = New StreamReader(FileName, Encoding.Default)
 
-        '選択OFFの場合
-        If Obj.DropDownStyle = ComboBoxStyle.DropDownList Then GoTo LOOP_1
-
         '先頭の項目はコントロールのTextに格納
         While sr.EndOfStream = False
             Txt = sr.ReadLine()
             If Left(Txt, 2) <> "//" Then Exit While
         End While
+        '選択OFFの場合
+        If Obj.DropDownStyle = ComboBoxStyle.DropDownList Then GoTo LOOP_1
         Obj.Text = Txt
         GoTo LOOP_1
 
@@ -54,8 +53,8 @@ LOOP_0:
         End If
         Obj.Items.Add(Txt)
 LOOP_1:
-        ' For a DropDownList the first saved line (the text) is read here as an ordinary item, and
-        ' leading "//" lines are kept.
+        ' For a DropDownList the first saved line (the text) is skipped like for the other styles,
+        ' but it does not become the Text.
         If sr.EndOfStream = False Then GoTo LOOP_0
 
         sr.Close()

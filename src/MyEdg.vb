@@ -17,12 +17,12 @@ Module MyEdg
             Dim Ln As String = Sr.ReadLine()
             If IsNothing(Ln) = True Then
                 Exit While
-            ElseIf Ln Like "//*" = True Then
+            ElseIf Ln Like "//*" = True OrElse InStr(Ln, ":") = 0 Then
 
             ElseIf Left(Ln, 1) = """" Then
                 SiteUrl = StrExcludeDblQuart(Ln)
             Else
-                Dim Sp() As String = Split(Ln, ":")
+                Dim Sp() As String = Split(Ln, ":", 2)
                 AddStr(AutoInputSiteUrl, SiteUrl)
                 AddStr(AutoInputElementName, Sp(0))
                 AddStr(AutoInputText, Sp(1))
@@ -50,7 +50,7 @@ Module MyEdg
     Sub Message_Add(ByVal Mes As String)
         'JavaScriptメッセージの記録
 
-        Dim Sp() As String = Split(Mes, ",")
+        Dim Sp() As String = Split(Mes, ",", 2)
         Dim Idx As Integer = HaveStr(JavaElement, Sp(0))
         If Idx < 0 Then
             AddStr(JavaElement, Sp(0))

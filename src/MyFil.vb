@@ -72,30 +72,27 @@ Module MyFil
 		FO_RENAME = &H4
 	End Enum
 
-	<StructLayout(LayoutKind.Explicit, Pack:=1)>
+	' The fields follow one another with natural alignment, as shell32 lays them out for the 64-bit
+	' process that an AnyCPU build runs as.
+	<StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)>
 	Public Structure SHFILEOPSTRUCT
-		<FieldOffset(0)>
 		Public hWnd As IntPtr
 
-		<FieldOffset(0)>
 		Public wFunc As Integer
 
-		<FieldOffset(0), MarshalAs(UnmanagedType.LPStr)>
+		<MarshalAs(UnmanagedType.LPWStr)>
 		Public pFrom As String
 
-		<FieldOffset(0), MarshalAs(UnmanagedType.LPStr)>
+		<MarshalAs(UnmanagedType.LPWStr)>
 		Public pTo As String
 
-		<FieldOffset(0)>
 		Public fFlags As Short
 
-		<FieldOffset(0)>
 		Public fAnyOperationsAborted As Boolean
 
-		<FieldOffset(0)>
 		Public hNameMappings As IntPtr
 
-		<FieldOffset(0), MarshalAs(UnmanagedType.LPStr)>
+		<MarshalAs(UnmanagedType.LPWStr)>
 		Public lpszProgressTitle As String
 	End Structure
 
@@ -158,8 +155,8 @@ Module MyFil
 		With Stru
 			.hWnd = CType(m_Object.Handle.ToInt32(), IntPtr)
 			.wFunc = FileFuncFlags.FO_MOVE
-			.pFrom = Marshal.StringToCoTaskMemAnsi(file_a)
-			.pTo = file_b
+			.pFrom = file_a + Chr(0) + Chr(0)
+			.pTo = file_b + Chr(0) + Chr(0)
 			.fFlags = Flags
 		End With
 
@@ -190,8 +187,8 @@ Module MyFil
 		With Stru
 			.hWnd = CType(m_Object.Handle.ToInt32(), IntPtr)
 			.wFunc = FileFuncFlags.FO_RENAME
-			.pFrom = file_a
-			.pTo = file_b
+			.pFrom = file_a + Chr(0) + Chr(0)
+			.pTo = file_b + Chr(0) + Chr(0)
 			.fFlags = Flags
 		End With
 
@@ -233,6 +230,7 @@ Module MyFil
 
 		'Error
 LB_ERR:
+		FileClose(Fil)
 		Return ErrorHandler_FileOpen(FileName)
 
 	End Function
@@ -531,11 +529,13 @@ LB_ERR:
 	As Boolean
 
 		Dim i, j As Integer
+		' The quoting works on a copy, so the caller's Chart keeps its text.
+		Chart = CType(Chart.Clone(), String(,))
 		For j = 0 To UBound(Chart, 2)
 			For i = 0 To UBound(Chart, 1)
 				Chart(i, j) = Replace(Chart(i, j), Chr(34), Chr(34) & Chr(34))
 				If InStr(Chart(i, j), Chr(34)) <> 0 OrElse
-			   InStr(Chart(i, j), Chr(44)) <> 0 Then
+			   InStr(Chart(i, j), Dlm) <> 0 Then
 					Chart(i, j) = Chr(34) & Chart(i, j) & Chr(34)
 				End If
 			Next
@@ -555,6 +555,7 @@ LB_ERR:
 		Return True
 
 LB_ERR:
+		If SW IsNot Nothing Then SW.Dispose()
 		Return False
 
 	End Function
@@ -564,8 +565,12 @@ LB_ERR:
 
 		Dim Biry As New FileStream(FileName, FileMode.Open, FileAccess.Read)
 		Dim f As BinaryFormatter = New BinaryFormatter
-		Dim Obj = f.Deserialize(Biry)
-		Biry.Close()
+		Dim Obj As Object
+		Try
+			Obj = f.Deserialize(Biry)
+		Finally
+			Biry.Close()
+		End Try
 
 		Return Obj
 
@@ -890,7 +895,7 @@ END_PROC:
 			If InStr(1, m_FileName, "\", vbBinaryCompare) = 0 Then
 				Parent = ""
 			Else
-				Parent = Right(Path(), InStr(1, StrReverse(Path()), "\", vbBinaryCompare) - 1)
+				Parent = Mid(Path(), InStrRev(Path(), "\", -1, vbBinaryCompare) + 1)
 			End If
 		End Get
 	End Property

@@ -180,17 +180,22 @@ Module MyFrm
         End If
     End Sub
     Public Function Window_Close(WinCap As String) As Boolean
-        Dim WHnd As Integer
+        Dim WHnd As Integer, LastHnd As Integer
         ' FindWindow returns one window at a time, so this repeats until no top-level window has
-        ' this caption.
+        ' this caption (True when it closed at least one), or until a window that was sent
+        ' WM_CLOSE is still there (False).
         Do While True
             WHnd = API.FindWindow(Nothing, WinCap)
             If WHnd = 0 Then
+                Return LastHnd <> 0
+            End If
+            If WHnd = LastHnd Then
                 Return False
             End If
             API.SendMessage(WHnd,
                             API.WINDOW_MESSAGE.WM_CLOSE,
                             0, 0)
+            LastHnd = WHnd
         Loop
 
     End Function
@@ -533,20 +538,20 @@ Module MyFrm
         End If
     End Function
     Public Function Font_CheckUsable(FontName As String) As Boolean
-        With New System.Drawing.Text.InstalledFontCollection() ' フォントコレクションを作成
+        Using Ifc As New System.Drawing.Text.InstalledFontCollection() ' フォントコレクションを作成
             ' システム内フォントが使えるものか判定
             Dim Fmy As System.Drawing.FontFamily
             ' The installed font names are read once into FontNameCache. Fonts installed after the
             ' first call are not seen.
             If IsNothing(FontNameCache) Then
-                For Each Fmy In .Families ' インストールされている全てのフォントを列挙　※ビットマップフォントは除く
+                For Each Fmy In Ifc.Families ' インストールされている全てのフォントを列挙　※ビットマップフォントは除く
                     MyArr.AddStr(FontNameCache, Fmy.Name) ' フォント名を格納
                 Next Fmy
             End If
             For i As Integer = 0 To UBound(FontNameCache)
                 If FontName = FontNameCache(i) Then Return True
             Next
-        End With
+        End Using
         Return False
     End Function
     ''' <summary>

@@ -39,6 +39,9 @@ Module MySrt
     ''' </summary>
     Public Function Get_SortInteger(List() As Integer, Dir As SortOrder) As Integer()
 
+        If IsNothing(List) Then
+            Return Nothing
+        End If
         Dim dic(UBound(List, 1)) As Integer
         Dim AList(UBound(List, 1)) As Boolean
         Dim SmallVal As Integer
@@ -47,19 +50,17 @@ Module MySrt
 
         Dim i As Integer = 0
 
-        If IsNothing(List) Then
-            Return Nothing
-        End If
         If Dir = SortOrder.Ascending Then
             '17.Feb info! #39
             BigVal = Integer.MinValue
             For ix As Integer = 0 To UBound(List, 1)
 
                 SmallVal = Integer.MaxValue
+                SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     ' Strict < means the lowest index wins among equal values, so ties stay in
                     ' original order.
-                    If Not AList(Cnt1) AndAlso List(Cnt1) < SmallVal Then
+                    If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse List(Cnt1) < SmallVal) Then
                         SmallIXInit = Cnt1
                         SmallVal = List(Cnt1)
                     End If
@@ -75,11 +76,12 @@ Module MySrt
             For ix As Integer = 0 To UBound(List, 1)
 
                 BigVal = Integer.MinValue
+                SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     ' Strict < keeps ties in original index order here too. When values repeat,
                     ' descending is therefore not the reversed ascending map: {5, 5} gives {0, 1}
                     ' both ways.
-                    If Not AList(Cnt1) AndAlso BigVal < List(Cnt1) Then
+                    If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse BigVal < List(Cnt1)) Then
                         SmallIXInit = Cnt1
                         BigVal = List(Cnt1)
                     End If
@@ -95,6 +97,9 @@ Module MySrt
     End Function
     Public Function Get_SortLong(List() As Long, Dir As SortOrder) As Integer()
 
+        If IsNothing(List) Then
+            Return Nothing
+        End If
         Dim dic(UBound(List, 1)) As Integer
         Dim AList(UBound(List, 1)) As Boolean
         Dim SmallVal As Long
@@ -103,17 +108,15 @@ Module MySrt
 
         Dim i As Integer = 0
 
-        If IsNothing(List) Then
-            Return Nothing
-        End If
         If Dir = SortOrder.Ascending Then
             '17.Feb info! #39
             BigVal = Long.MinValue
             For ix As Integer = 0 To UBound(List, 1)
 
                 SmallVal = Long.MaxValue
+                SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
-                    If Not AList(Cnt1) AndAlso List(Cnt1) < SmallVal Then
+                    If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse List(Cnt1) < SmallVal) Then
                         SmallIXInit = Cnt1
                         SmallVal = List(Cnt1)
                     End If
@@ -128,8 +131,9 @@ Module MySrt
             For ix As Integer = 0 To UBound(List, 1)
 
                 BigVal = Long.MinValue
+                SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
-                    If Not AList(Cnt1) AndAlso BigVal < List(Cnt1) Then
+                    If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse BigVal < List(Cnt1)) Then
                         SmallIXInit = Cnt1
                         BigVal = List(Cnt1)
                     End If
@@ -145,6 +149,9 @@ Module MySrt
     End Function
     Public Function Get_SortDouble(List() As Double, Dir As SortOrder) As Integer()
 
+        If IsNothing(List) Then
+            Return Nothing
+        End If
         Dim dic(UBound(List, 1)) As Integer
         Dim AList(UBound(List, 1)) As Boolean
         Dim SmallVal As Double
@@ -153,17 +160,15 @@ Module MySrt
 
         Dim i As Integer = 0
 
-        If IsNothing(List) Then
-            Return Nothing
-        End If
         If Dir = SortOrder.Ascending Then
             '17.Feb info! #39
             BigVal = Double.MinValue
             For ix As Integer = 0 To UBound(List, 1)
 
                 SmallVal = Double.MaxValue
+                SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
-                    If Not AList(Cnt1) AndAlso List(Cnt1) < SmallVal Then
+                    If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse List(Cnt1) < SmallVal) Then
                         SmallIXInit = Cnt1
                         SmallVal = List(Cnt1)
                     End If
@@ -178,8 +183,9 @@ Module MySrt
             For ix As Integer = 0 To UBound(List, 1)
 
                 BigVal = Double.MinValue
+                SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
-                    If Not AList(Cnt1) AndAlso BigVal < List(Cnt1) Then
+                    If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse BigVal < List(Cnt1)) Then
                         SmallIXInit = Cnt1
                         BigVal = List(Cnt1)
                     End If
@@ -224,6 +230,9 @@ Module MySrt
     ''' </summary>
     Public Function Get_SortString(List() As String, Dir As SortOrder) As Integer()
 
+        If IsNothing(List) Then
+            Return Nothing
+        End If
         Dim dic(UBound(List, 1)) As Integer
         Dim AList(UBound(List, 1)) As Boolean
         Dim SmallVal As String
@@ -232,21 +241,19 @@ Module MySrt
 
         Dim i As Integer = 0
 
-        If IsNothing(List) Then
-            Return Nothing
-        End If
         If Dir = SortOrder.Ascending Then
             '17.Feb info! #39
             For ix As Integer = 0 To UBound(List, 1)
 
-                ' Nothing means no candidate yet in this pass, so the first unmarked string
-                ' becomes the start value.
+                ' -1 means no candidate yet in this pass, so the first unmarked string becomes
+                ' the start value, even when it is Nothing.
                 BigVal = Nothing
+                SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     If Not AList(Cnt1) Then
                         ' With <, a later equal string replaces the earlier one, so among
                         ' duplicates the highest index comes first, in both directions.
-                        If IsNothing(BigVal) OrElse List(Cnt1) <= BigVal Then
+                        If SmallIXInit < 0 OrElse List(Cnt1) <= BigVal Then
                             SmallIXInit = Cnt1
                             BigVal = List(Cnt1)
                         End If
@@ -260,9 +267,10 @@ Module MySrt
             For ix As Integer = 0 To UBound(List, 1)
 
                 SmallVal = Nothing
+                SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     If Not AList(Cnt1) Then
-                        If IsNothing(SmallVal) OrElse SmallVal <= List(Cnt1) Then
+                        If SmallIXInit < 0 OrElse SmallVal <= List(Cnt1) Then
                             SmallIXInit = Cnt1
                             SmallVal = List(Cnt1)
                         End If
@@ -278,6 +286,9 @@ Module MySrt
     End Function
     Public Function Get_SortDate(ByRef List() As Date, Dir As SortOrder) As Integer()
 
+        If IsNothing(List) Then
+            Return Nothing
+        End If
         Dim dic(UBound(List, 1)) As Integer
         Dim AList(UBound(List, 1)) As Boolean
         Dim SmallVal As Date
@@ -286,17 +297,15 @@ Module MySrt
 
         Dim i As Integer = 0
 
-        If IsNothing(List) Then
-            Return Nothing
-        End If
         If Dir = SortOrder.Ascending Then
             '17.Feb info! #39
             BigVal = Date.MinValue
             For ix As Integer = 0 To UBound(List, 1)
 
                 SmallVal = Date.MaxValue
+                SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
-                    If Not AList(Cnt1) AndAlso List(Cnt1) < SmallVal Then
+                    If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse List(Cnt1) < SmallVal) Then
                         SmallIXInit = Cnt1
                         SmallVal = List(Cnt1)
                     End If
@@ -311,8 +320,9 @@ Module MySrt
             For ix As Integer = 0 To UBound(List, 1)
 
                 BigVal = Date.MinValue
+                SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
-                    If Not AList(Cnt1) AndAlso BigVal < List(Cnt1) Then
+                    If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse BigVal < List(Cnt1)) Then
                         SmallIXInit = Cnt1
                         BigVal = List(Cnt1)
                     End If

@@ -46,8 +46,9 @@ Friend Module MySys
         Else
             Architecture = "x86"
         End If
-        ' Major and Minor are joined as text, e.g. 6 and 3 give "6.3" and then 6.3F.
-        Select Case CSng(Major & "." & Minor)
+        ' Major and Minor are joined as text, e.g. 6 and 3 give "6.3" and then 6.3F. Val reads the
+        ' "." whatever the culture's decimal separator is.
+        Select Case CSng(Val(Major & "." & Minor))
             Case Is <= 6.0F
                 bufGetVer = "Legacy Windows"
             Case 6.1F
@@ -80,7 +81,7 @@ Friend Module MySys
         Call Windows_GetVersion(Major, Minor)
 
         ' The result is compared against 10.0 by callers. On Windows 10, "10.0" gives 10.
-        Return CInt(Major & "." & Minor)
+        Return CInt(Val(Major & "." & Minor))
     End Function
 
     'モニター電源制御
@@ -281,7 +282,7 @@ Friend Module MySys
                     Mozilla_Sub = IIf(flgBit = 0, "", "Wow6432Node\")
                     keyPath = "SOFTWARE\" & Mozilla_Sub & "Mozilla\Mozilla Firefox"
                     FF_Dir = RegistryGet_SZ(HKEY_LOCAL_MACHINE, keyPath, "CurrentVersion")
-                    If FF_Dir <> "" Then FF_Flg = True
+                    If FF_Dir <> "" Then FF_Flg = True : Exit For
                 Next
                 If FF_Flg = False Then
                     GetAppFolder = ""
@@ -313,14 +314,14 @@ Friend Module MySys
             Case "VV", "Vivaldi"
                 keyPath = "Software\Vivaldi"
                 StrBuf = RegistryGet_SZ(HKEY_CURRENT_USER, keyPath, "DestinationFolder")
-                GetAppFolder = StrBuf & "\Application"
+                GetAppFolder = If(StrBuf = "", "", StrBuf & "\Application")
                 Exit Function
             Case "GC", "Chrome", "GoogleChrome"
                 keyPath = "Software\Microsoft\Windows\CurrentVersion\App Paths\chrome.exe"
                 StrBuf = RegistryGet_SZ(HKEY_LOCAL_MACHINE, keyPath, "Path")
                 GetAppFolder = StrBuf
                 Exit Function
-            Case "LS ", "LunaScape"
+            Case "LS", "LunaScape"
                 keyPath = "SOFTWARE\Lunascape Corporation\Lunascape5"
                 ' An empty value name reads the key's default value.
                 StrBuf = RegistryGet_SZ(HKEY_LOCAL_MACHINE, keyPath, "")

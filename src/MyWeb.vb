@@ -172,6 +172,7 @@ Module MyWeb
 
         Catch ex As Exception
 
+            ObjWeb.Dispose()
             Return Nothing
 
         End Try
@@ -441,8 +442,8 @@ Module MyWeb
                     '
                     If TimeLimit < Environment.TickCount - TimNow Then
 
-                        ' Passing the limit drops everything received so far.
-                        Return Nothing
+                        ' Passing the limit drops everything received so far; L0 closes the handles.
+                        GoTo L0
 
                     End If
 
@@ -724,7 +725,7 @@ L0:
         '   Declare
         '   Initialize
         '   Make
-        Obj.ScriptErrorsSuppressed = True
+        Obj.ScriptErrorsSuppressed = FlgSilent
         '   Output
     End Sub
 
@@ -1058,10 +1059,11 @@ Continue_Label:
             Next
 
             Idx = MySrt.Get_SortString(AblAll, If(FlgLnk.HasFlag(EnumWebLinkAbstract.SORT_DOWN), SortOrder.Descending, SortOrder.Ascending))
+            ReDim DatAbl(UBound(iDat))
 
             For i = 0 To UBound(iDat)
 
-                DatAbl(Idx(i)) = iDat(i)
+                DatAbl(i) = iDat(Idx(i))
 
             Next
 
@@ -1300,18 +1302,18 @@ L0:
 
             If IsNothing(Itm) Then Exit Do
 
-            ' Lines starting with "//" are comments. A line starting with a double quote sets
-            ' the URL pattern for the lines after it.
-            If Itm Like "//*" Then
+            ' Lines starting with "//" are comments, and lines without ":" (blank ones too) are
+            ' skipped. A line starting with a double quote sets the URL pattern for the lines
+            ' after it.
+            If Itm Like "//*" OrElse InStr(Itm, ":") = 0 Then
             ElseIf Left(Itm, 1) = Chr(34) Then
 
                 Url = MyStr.StrExcludeDblQuart(Itm)
 
             Else
 
-                ' Only the text before the second ":" is kept, so "time:10:30" stores "10". A
-                ' line without ":", a blank one included, makes Vl(1) throw.
-                Vl = Split(Itm, ":")
+                ' Everything after the first ":" is the text, so "time:10:30" stores "10:30".
+                Vl = Split(Itm, ":", 2)
                 ' Entries before any quoted line get an empty pattern, which matches only an
                 ' empty URL.
                 MyArr.AddStr(AutoInputSiteUrl, Url)
@@ -1808,7 +1810,7 @@ Optional Limit As Integer = 1.0 * 1000) As HtmlElement
             ' The tag name is uppercased first, so Tag must be given in uppercase.
             If StrConv(ele.TagName, VbStrConv.Uppercase) = Tag Then
 
-                If StrConv(ele.GetType.ToString, VbStrConv.Uppercase) = Typ Then
+                If StrConv(ele.GetAttribute("type"), VbStrConv.Uppercase) = Typ Then
 
                     Return ele
 
@@ -2091,7 +2093,7 @@ Optional Limit As Integer = 1.0 * 1000) As HtmlElement
         Dim bDat() As Byte
         '   Initialize
         '   Make
-        ReDim bDat(ObjIE.DocumentStream.Length)
+        ReDim bDat(ObjIE.DocumentStream.Length - 1)
         ObjIE.DocumentStream.Read(bDat, 0, ObjIE.DocumentStream.Length)
 
         ' Bytes are decoded with the encoding the loaded document reports.
@@ -2108,9 +2110,7 @@ Optional Limit As Integer = 1.0 * 1000) As HtmlElement
         '   Declare
         '   Initialize
         '   Make
-        Txt = Replace(Txt, " & quot;", Chr(34))
-        ' "&amp;" is decoded before "&lt;" and "&gt;", so "&amp;lt;" ends as "<".
-        Txt = Replace(Txt, "&amp;", "&")
+        Txt = Replace(Txt, "&quot;", Chr(34))
         Txt = Replace(Txt, "&lt;", "<")
         Txt = Replace(Txt, "&gt;", ">")
         Txt = Replace(Txt, "&nbsp;", " ")
@@ -2118,6 +2118,8 @@ Optional Limit As Integer = 1.0 * 1000) As HtmlElement
         Txt = Replace(Txt, "&copy;", "(C)")
         Txt = Replace(Txt, "&lrm;", "")
         Txt = Replace(Txt, "&times;", "×")
+        ' "&amp;" is decoded last, so "&amp;lt;" ends as "&lt;" and not as "<".
+        Txt = Replace(Txt, "&amp;", "&")
         ' The wave dash and the fullwidth tilde look alike but are different code points. This
         ' maps the first to the second.
         Txt = Replace(Txt, "〜", "～")
@@ -2134,10 +2136,10 @@ Optional Limit As Integer = 1.0 * 1000) As HtmlElement
         '   Declare
         '   Initialize
         '   Make
-        Txt = Replace(Txt, Chr(34), "&quot;")
-        ' "&" is escaped before "<" and ">" so the entities those produce are not escaped
-        ' again.
+        ' "&" is escaped first, so the entities that the other replacements produce are not
+        ' escaped again.
         Txt = Replace(Txt, "&", "&amp;")
+        Txt = Replace(Txt, Chr(34), "&quot;")
         Txt = Replace(Txt, "<", "&lt;")
         Txt = Replace(Txt, ">", "&gt;")
         Txt = Replace(Txt, " ", "&nbsp;")
@@ -2545,7 +2547,7 @@ L120:
 
             Dat(i) = HtmlTagGet(Txt, Ofs(i), Tg2(i), Pll(i))
 
-            If Ofs(i) <> 0 Then
+            If Ofs(i) <> 0 AndAlso (Len = -1 OrElse Ofs(i) < Len) Then
 
                 Len = Ofs(i)
                 l = i
@@ -2745,7 +2747,7 @@ L120:
     '+-------------------------------------------------------------------------------------------------------
     '   修正日時    2011/12/30  (Fri)
     '+-------------------------------------------------------------------------------------------------------
-    Public Function XmlTagGet(Xml As String, Tag As String, Optional ByRef Ofs As Integer = 1, Optional Idx As Integer = 0, Optional Pull As String = "") As String
+    Public Function XmlTagGet(Xml As String, Tag As String, Optional ByRef Ofs As Integer = 1, Optional Idx As Integer = 0, Optional ByRef Pull As String = "") As String
 
         '   Declare
         Dim i As Integer, j As Integer

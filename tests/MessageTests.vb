@@ -10,6 +10,8 @@ Public Class MessageTests
         Assert.Equal("456", MyEdg.Message_Get("login_id"))
         Assert.Equal("19600401", MyEdg.Message_Get("login_pwd"))
         Assert.Null(MyEdg.Message_Get("btn_Search_Medical"))
+        MyEdg.Message_Add("medical_institution_name,市民会館,大ホール")
+        Assert.Equal("市民会館,大ホール", MyEdg.Message_Get("medical_institution_name"))
         MyEdg.Message_Clear()
         Assert.Null(MyEdg.Message_Get("login_id"))
     End Sub
