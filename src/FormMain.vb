@@ -39,12 +39,12 @@ Public Class FormMain
     Program.SaveInit()
   End Sub
 
-  Private Sub FormEdge_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
+  Private Sub FormMain_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
     'ツールバーのリサイズを行います
     TsComboUrl.Size = MyTst.GetSpringWidth(TBarMain, TsComboUrl, False)
   End Sub
 
-  Private Sub ToolStrip1_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles TBarMain.ItemClicked
+  Private Sub TBarMain_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles TBarMain.ItemClicked
     ' Matches the designer Name strings, so renaming a toolbar button silently drops its action.
     Select Case e.ClickedItem.Name
       Case "TsButtonBack"
@@ -105,21 +105,21 @@ Public Class FormMain
     ' fire.
     Me.CheckTimer.Checked = False
     ' The hint text counts as empty, like a blank box.
-    If TextLink.Text = "" Or TextLink.Text = "各自治体のＨＰに掲載の予約サイトのリンクをそのままコピペして下さい。" Then
+    If TextLink.Text = "" Or TextLink.Text = DEFAULT_LINK Then
       MsgBox("リンクURLを設定してください。", MsgBoxStyle.Critical)
       Exit Sub
     End If
-    If TextTicketNumber.Text = "" Or TextTicketNumber.Text = "接種券に記載の番号を入力してください。" Then
+    If TextTicketNumber.Text = "" Or TextTicketNumber.Text = DEFAULT_TICKET_NUMBER Then
       MsgBox("接種券番号を設定してください。", MsgBoxStyle.Critical)
       Exit Sub
     End If
-    If TextPW.Text = "" Or TextPW.Text = "生年月日を８桁で入力してください。YYYYMMDD。" Then
+    If TextPW.Text = "" Or TextPW.Text = DEFAULT_PW Then
       MsgBox("パスワードを設定してください。", MsgBoxStyle.Critical)
       Exit Sub
     End If
     Me.PBar.Value = 0
-    ' Seven steps in all for the progress bar.
-    Me.PBar.Maximum = 7
+    ' The bar is full at FINISH, the last of the seven steps.
+    Me.PBar.Maximum = SECTION.FINISH
     ' Navigate throws on a malformed URI, which happens before the section changes or the step
     ' timer starts.
     Try
@@ -166,7 +166,7 @@ Public Class FormMain
     Dim tbox As TextBox = CType(sender, TextBox)
     ' Assigning Text raises TextChanged again (under Mono even when the text is the same), so
     ' the text is assigned only when CorrectSecurityCode changed it.
-    Dim Txt As String = MyStr.CorrectSecurityCode(CType(sender, TextBox).Text)
+    Dim Txt As String = MyStr.CorrectSecurityCode(tbox.Text)
     If tbox.Text <> Txt Then tbox.Text = Txt
   End Sub
 

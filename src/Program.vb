@@ -70,7 +70,7 @@ Module Program
             Dim Init_Width, Init_Height As Integer
 
             Init_Width = Math.Min(1200, Screen.PrimaryScreen.Bounds.Width)
-            Init_Height = Math.Min(Screen.PrimaryScreen.Bounds.Height, Screen.PrimaryScreen.Bounds.Height)
+            Init_Height = Screen.PrimaryScreen.Bounds.Height
 
             .Visible = False 'RE-LOAD FOR COMMON-DIALOG
             ' Defaults centre the window, e.g. a 1920-wide screen with width 1200 gives left 360.
