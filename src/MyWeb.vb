@@ -52,8 +52,7 @@ Module MyWeb
     Public DefaultWaitTime As Long
 
     ''' <summary>
-    ''' These are the field indexes of a merge-file line as RssMakeAll reads it. That code uses
-    ''' the same numbers as literals, so keep the two in step.
+    ''' These are the field indexes of a merge-file line as RssMakeAll reads it.
     ''' </summary>
     Private Const MCOL_PUBLISH_DATE As Integer = 1
     Private Const MCOL_TITLE As Integer = 2
@@ -95,12 +94,10 @@ Module MyWeb
         '   Declare
         '   Initialize
         '   Make
-        Dim Enc As System.Text.Encoding
         ' Percent-escapes are read as code page 932 bytes, so text escaped in another charset
         ' decodes wrongly.
-        Enc = System.Text.Encoding.GetEncoding(932)
         '   Output
-        UrlDecode = HttpUtility.UrlDecode(Txt, Enc)
+        UrlDecode = HttpUtility.UrlDecode(Txt, System.Text.Encoding.GetEncoding(932))
 
 
     End Function
@@ -214,8 +211,6 @@ Module MyWeb
         ' message and Nothing is returned.
         Dim ObjRs As System.Net.HttpWebResponse
         Dim ObjSr As IO.Stream
-        Dim Dat() As Byte
-        Dim i As Integer
         Dim DatSel() As Byte
         Dim ex As Exception
         Dim wex As System.Net.WebException
@@ -705,9 +700,7 @@ L0:
         '   Initialize
         '   Make
         Hed += vbCrLf
-        ReDim PostData(Len(Pst) - 1)
         ' The body is encoded as code page 932, so Pst must already be form-encoded to match.
-        ' Its byte count can differ from Len(Pst).
         PostData = System.Text.Encoding.GetEncoding(932).GetBytes(Pst)
         ' Navigate with postData sends a POST. Hed holds CRLF-separated header lines, and the
         ' final CRLF is added above.
@@ -869,24 +862,24 @@ L0:
         Dim Ins As String
 
         Dim TagTrm As String = ""
-        Dim DayAbl(1) As Integer
+        Dim PosAnchor(1) As Integer
         '   Initialize
         Htm = Html
         Ins = [Base]
 
         i = 1
         '   Make    " href= ""を探す
-        Dim [Try] As Integer
+        Dim PosHref As Integer
         Dim Dir As String
         Do While i < Len(Htm)
 
             FlgEnb = True
             ' Only "<a " and "<A " followed by a space are found. An anchor whose name is
             ' followed by a tab or newline is not.
-            DayAbl(0) = InStr(i, Htm, "<a ", vbBinaryCompare)
-            DayAbl(1) = InStr(i, Htm, "<A ", vbBinaryCompare)
+            PosAnchor(0) = InStr(i, Htm, "<a ", vbBinaryCompare)
+            PosAnchor(1) = InStr(i, Htm, "<A ", vbBinaryCompare)
 
-            If DayAbl(0) = 0 AndAlso DayAbl(1) = 0 Then
+            If PosAnchor(0) = 0 AndAlso PosAnchor(1) = 0 Then
 
                 '   ?すべてのアンカーを取り出したらループから抜ける
                 FlgEnb = False
@@ -895,9 +888,9 @@ L0:
 
                 ' InStr gives 0 for not found, so the lower non-zero position wins. {0, 57}
                 ' picks the uppercase anchor at 57.
-                If DayAbl(1) = 0 OrElse (DayAbl(0) <> 0 AndAlso DayAbl(0) < DayAbl(1)) Then
+                If PosAnchor(1) = 0 OrElse (PosAnchor(0) <> 0 AndAlso PosAnchor(0) < PosAnchor(1)) Then
 
-                    i = DayAbl(0)
+                    i = PosAnchor(0)
                     ' HtmlTagGet moves i past this anchor's opening tag through its ByRef
                     ' offset. That move is what lets the scan go on, and TagTrm receives the
                     ' attribute text.
@@ -905,7 +898,7 @@ L0:
 
                 Else
 
-                    i = DayAbl(1)
+                    i = PosAnchor(1)
                     InsWrd = HtmlTagGet(Htm, i, "A", TagTrm)
 
                 End If
@@ -918,9 +911,9 @@ L0:
 
                 Else
                     '?   アンカーあり
-                    [Try] = MyCom.InString(1, TagTrm, "href="",HREF=""", 0, -1)
+                    PosHref = MyCom.InString(1, TagTrm, "href="",HREF=""", 0, -1)
 
-                    If [Try] Then
+                    If PosHref Then
 
                         ' Only a double-quoted href value is taken. Without an href key, the
                         ' whole attribute text is kept as the link.
@@ -1119,7 +1112,7 @@ L0:
     Public Sub WebBrowser_GetModeIE()
         '   Declare
         Dim Ver As String
-        Dim Ma1 As Integer, Mi1 As Integer, x As Integer
+        Dim Ma1 As Integer, Mi1 As Integer, Bld As Integer
         Dim i As Integer
         '   Initialize
         Ver = WebBrowser_GetVersionIE()
@@ -1143,15 +1136,15 @@ L0:
 
         End Select
 
-        x = 0
-        Call MySys.Windows_GetVersion(Ma1, Mi1, x, "")
+        Bld = 0
+        Call MySys.Windows_GetVersion(Ma1, Mi1, Bld, "")
         ' "###" becomes the Windows major.minor, so 10 and 0 give "Windows NT 10.0".
         UserAgent = Replace(UserAgent, "###", CStr(Ma1) + "." + CStr(Mi1))
 
         For i = 0 To 1
 
-            If i = 0 Then Call MyReg.Registry_GetKeyList(&H80000002UI, "SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings\User Agent\Post Platform")
-            If i = 1 Then Call MyReg.Registry_GetKeyList(&H80000002UI, "SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings\5.0\User Agent\Post Platform")
+            If i = 0 Then Call MyReg.Registry_GetKeyList(MyReg.HKEY_LOCAL_MACHINE, "SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings\User Agent\Post Platform")
+            If i = 1 Then Call MyReg.Registry_GetKeyList(MyReg.HKEY_LOCAL_MACHINE, "SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings\5.0\User Agent\Post Platform")
 
         Next
 
@@ -1169,12 +1162,12 @@ L0:
 
         ' svcVersion is read first because on newer IE the Version value keeps a 9.x prefix.
         Key = "svcVersion"
-        WebBrowser_GetVersionIE = MyReg.RegistryGet_SZ(&H80000002UI, Sub_, Key, False)
+        WebBrowser_GetVersionIE = MyReg.RegistryGet_SZ(MyReg.HKEY_LOCAL_MACHINE, Sub_, Key, False)
 
         If WebBrowser_GetVersionIE = "" Then
 
             Key = "Version"
-            WebBrowser_GetVersionIE = MyReg.RegistryGet_SZ(&H80000002UI, Sub_, Key, False)
+            WebBrowser_GetVersionIE = MyReg.RegistryGet_SZ(MyReg.HKEY_LOCAL_MACHINE, Sub_, Key, False)
 
         End If
 
@@ -1197,8 +1190,8 @@ L0:
         SubKey = "Software\Microsoft\Internet Explorer\Main\FeatureControl\FEATURE_BROWSER_EMULATION"
         ' The subkey is created first so the reads and writes below find it. This happens even
         ' when FlgWrt is False.
-        MyReg.Registry_MakeSubKey(&H80000001UI, SubKey)   '   Check If the Parent Key is Exist
-        ModeIE_BrowserEmulation = MyReg.RegistryGet_DWORD(&H80000001UI, SubKey, ExeNam, False)
+        MyReg.Registry_MakeSubKey(MyReg.HKEY_CURRENT_USER, SubKey)   '   Check If the Parent Key is Exist
+        ModeIE_BrowserEmulation = MyReg.RegistryGet_DWORD(MyReg.HKEY_CURRENT_USER, SubKey, ExeNam, False)
 
         Select Case ModeIE
 
@@ -1217,13 +1210,13 @@ L0:
 
         ' The stored mode keeps the value read above unless the write is requested and
         ' succeeds.
-        If FlgWrt = True AndAlso MyReg.RegistrySet_DWORD(&H80000001UI, SubKey, ExeNam, NewVal, False) = True Then _
+        If FlgWrt = True AndAlso MyReg.RegistrySet_DWORD(MyReg.HKEY_CURRENT_USER, SubKey, ExeNam, NewVal, False) = True Then _
             ModeIE_BrowserEmulation = NewVal
 
         '   Set the Document Mode
         SubKey = "Software\Microsoft\Internet Explorer\Main\FeatureControl\FEATURE_DOCUMENT_COMPATIBLE_MODE"
-        MyReg.Registry_MakeSubKey(&H80000001UI, SubKey)   '   Check If the Parent Key is Exist
-        ModeIE_DocumentCompatibleMode = MyReg.RegistryGet_DWORD(&H80000001UI, SubKey, ExeNam, False)
+        MyReg.Registry_MakeSubKey(MyReg.HKEY_CURRENT_USER, SubKey)   '   Check If the Parent Key is Exist
+        ModeIE_DocumentCompatibleMode = MyReg.RegistryGet_DWORD(MyReg.HKEY_CURRENT_USER, SubKey, ExeNam, False)
 
         Select Case ModeIE
 
@@ -1240,7 +1233,7 @@ L0:
         ' = 90000.
         NewVal = Math.Min(MaxDM * 10000, NewVal)
 
-        If FlgWrt = True AndAlso MyReg.RegistrySet_DWORD(&H80000001UI, SubKey, ExeNam, NewVal, False) = True Then _
+        If FlgWrt = True AndAlso MyReg.RegistrySet_DWORD(MyReg.HKEY_CURRENT_USER, SubKey, ExeNam, NewVal, False) = True Then _
             ModeIE_DocumentCompatibleMode = NewVal
 
     End Sub
@@ -1258,18 +1251,18 @@ L0:
         If ExeNam = "" Then ExeNam = MyFil.Name(Application.ExecutablePath)
         '   Make
         SubKey = "Software\Microsoft\Internet Explorer\Main\FeatureControl\FEATURE_MAXCONNECTIONSPERSERVER"
-        MyReg.Registry_MakeSubKey(&H80000001UI, SubKey)   '   Check If the Parent Key is Exist
+        MyReg.Registry_MakeSubKey(MyReg.HKEY_CURRENT_USER, SubKey)   '   Check If the Parent Key is Exist
 
-        ModeIE_MaxConnections = MyReg.RegistryGet_DWORD(&H80000001UI, SubKey, ExeNam, False)
+        ModeIE_MaxConnections = MyReg.RegistryGet_DWORD(MyReg.HKEY_CURRENT_USER, SubKey, ExeNam, False)
 
         ' ModeIE_MaxConnections follows only this first key.
-        If FlgWrt = True AndAlso MyReg.RegistrySet_DWORD(&H80000001UI, SubKey, ExeNam, NewMax, False) = True Then _
+        If FlgWrt = True AndAlso MyReg.RegistrySet_DWORD(MyReg.HKEY_CURRENT_USER, SubKey, ExeNam, NewMax, False) = True Then _
             ModeIE_MaxConnections = NewMax
 
         SubKey = "Software\Microsoft\Internet Explorer\Main\FeatureControl\FEATURE_MAXCONNECTIONSPER1_0SERVER"
-        MyReg.Registry_MakeSubKey(&H80000001UI, SubKey)   '   Check If the Parent Key is Exist
+        MyReg.Registry_MakeSubKey(MyReg.HKEY_CURRENT_USER, SubKey)   '   Check If the Parent Key is Exist
         ' The second key gets the same limit, but the result of this write is not checked.
-        If FlgWrt = True Then MyReg.RegistrySet_DWORD(&H80000001UI, SubKey, ExeNam, NewMax, False)
+        If FlgWrt = True Then MyReg.RegistrySet_DWORD(MyReg.HKEY_CURRENT_USER, SubKey, ExeNam, NewMax, False)
         '   Output
     End Sub
 
@@ -1724,16 +1717,15 @@ Optional Limit As Integer = 1.0 * 1000) As HtmlElement
         '   2016/12/14  (Wed)  Rewrite for a trouble case.
         Param = Param.ToLower
         ' The value is always returned in lowercase.
-        Dim oWk2 As String = Elm.GetAttribute(Param).ToString.ToLower
+        Dim Vle As String = Elm.GetAttribute(Param).ToLower
         ' An attribute whose value is a COM object stringifies to its type name. In that case
         ' the double-quoted value after param=" is read from the lowercased outer HTML
         ' instead.
-        If oWk2 = "system.__comobject" Then
-            Dim x As Integer = 1
+        If Vle = "system.__comobject" Then
             ' A value in single quotes or without quotes is not found by this fallback.
-            Return MyStr.MidToken(x, Elm.OuterHtml.ToLower, Param + "=""", Chr(34))
+            Return MyStr.MidToken(1, Elm.OuterHtml.ToLower, Param + "=""", Chr(34))
         Else
-            Return oWk2
+            Return Vle
         End If
 
         '   Output
@@ -1949,13 +1941,13 @@ Optional Limit As Integer = 1.0 * 1000) As HtmlElement
     '+-------------------------------------------------------------------------------------------------------
     '   修正日時    2010/09/07  (Tue)
     '+-------------------------------------------------------------------------------------------------------
-    Public Function GetInputElementByTitle(ByRef ObjDoc As HtmlDocument, Vle As String) As HtmlElement
+    Public Function GetInputElementByTitle(ByRef ObjDoc As HtmlDocument, Tit As String) As HtmlElement
 
         For Each Ele As HtmlElement In ObjDoc.All
 
             If StrConv(Ele.TagName, VbStrConv.Uppercase) = "INPUT" Then
 
-                If Ele.GetAttribute("Title") Like Vle Then
+                If Ele.GetAttribute("Title") Like Tit Then
 
                     Return Ele
 
@@ -2519,19 +2511,17 @@ L120:
     Public Function HtmlTagGets(ByRef Txt As String, ByRef Ofst As Integer, ByRef Tag As String, Optional ByRef Pull As String = "") As String
 
         '   Declare
-        Dim Wrd() As String
         ' Tag is a comma-separated list. Each name is searched with HtmlTagGet from the same
         ' starting Ofst.
         Dim Dat() As String
         Dim Ofs() As Integer
         Dim Pll() As String
-        Dim Len As Integer = -1
+        Dim MinOfs As Integer = -1
         Dim l As Integer
         Dim i As Integer
         Dim Tg2() As String
         Tg2 = Split(Tag, ",")
         '   Initialize
-        Wrd = Nothing
         ReDim Dat(UBound(Tg2))
         ReDim Pll(UBound(Tg2))
         ReDim Ofs(UBound(Tg2))
@@ -2547,9 +2537,9 @@ L120:
 
             Dat(i) = HtmlTagGet(Txt, Ofs(i), Tg2(i), Pll(i))
 
-            If Ofs(i) <> 0 AndAlso (Len = -1 OrElse Ofs(i) < Len) Then
+            If Ofs(i) <> 0 AndAlso (MinOfs = -1 OrElse Ofs(i) < MinOfs) Then
 
-                Len = Ofs(i)
+                MinOfs = Ofs(i)
                 l = i
 
             End If
@@ -2885,13 +2875,13 @@ L120:
                 ' caller's items until the sort below.
                 ReDim Preserve ItmWk(UBound(ItmWk) + 1)
                 With ItmWk(UBound(ItmWk))
-                    .Title = Vl(2)
-                    .Link = Vl(3)
+                    .Title = Vl(MCOL_TITLE)
+                    .Link = Vl(MCOL_LINK)
                     ' CDate parses with the current culture, so the stored date text must use
                     ' that culture's format.
-                    .PubDate = CDate(Vl(1))
-                    .Description = Vl(4)
-                    .Other = Vl(5)
+                    .PubDate = CDate(Vl(MCOL_PUBLISH_DATE))
+                    .Description = Vl(MCOL_DESCRIPTION)
+                    .Other = Vl(MCOL_OTHER)
                 End With
 
             Loop
