@@ -8,7 +8,7 @@ Module MyFil
 
 	Public TellMakeFolder As Boolean
 
-	Private m_Object As Form
+	Private m_OwnerForm As Form
 	Private m_FileName As String
 
 	Private Const SHARD_PIDL = &H1
@@ -110,16 +110,16 @@ Module MyFil
 
 
 	Public Sub File_SetForm(Frm As Form)
-		m_Object = Frm
+		m_OwnerForm = Frm
 	End Sub
 
-	Public Sub File_CopyToFolder(ByRef file_a As String, ByRef Folder As String)
+	Public Sub File_CopyToFolder(ByRef FileName As String, ByRef Folder As String)
 
 		MakeFolder(Folder)
 
 		Dim source_files = System.IO.Directory.GetFiles(
-			System.IO.Path.GetDirectoryName(file_a),
-			System.IO.Path.GetFileName(file_a)
+			System.IO.Path.GetDirectoryName(FileName),
+			System.IO.Path.GetFileName(FileName)
 		)
 		For Each file In source_files
 			Try
@@ -130,16 +130,16 @@ Module MyFil
 
 	End Sub
 
-	Public Sub File_Copy(ByRef file_a As String,
-						 ByRef file_b As String,
+	Public Sub File_Copy(ByRef FileFrom As String,
+						 ByRef FileTo As String,
 						 Optional ByRef Flags As FILE_OPERATION_FLAG = FILE_OPERATION_FLAG.FOF_DEFAULT)
 
 		Dim Stru As SHFILEOPSTRUCT
 		With Stru
-			.hWnd = m_Object.Handle
+			.hWnd = m_OwnerForm.Handle
 			.wFunc = FileFuncFlags.FO_COPY
-			.pFrom = file_a + Chr(0) + Chr(0)
-			.pTo = file_b + Chr(0) + Chr(0)
+			.pFrom = FileFrom + Chr(0) + Chr(0)
+			.pTo = FileTo + Chr(0) + Chr(0)
 			.fFlags = Flags
 		End With
 
@@ -147,16 +147,16 @@ Module MyFil
 
 	End Sub
 
-	Public Sub File_Move(ByRef file_a As String,
-						 ByRef file_b As String,
+	Public Sub File_Move(ByRef FileFrom As String,
+						 ByRef FileTo As String,
 						 Optional ByRef Flags As FILE_OPERATION_FLAG = FILE_OPERATION_FLAG.FOF_DEFAULT)
 
 		Dim Stru As SHFILEOPSTRUCT
 		With Stru
-			.hWnd = CType(m_Object.Handle.ToInt32(), IntPtr)
+			.hWnd = m_OwnerForm.Handle
 			.wFunc = FileFuncFlags.FO_MOVE
-			.pFrom = file_a + Chr(0) + Chr(0)
-			.pTo = file_b + Chr(0) + Chr(0)
+			.pFrom = FileFrom + Chr(0) + Chr(0)
+			.pTo = FileTo + Chr(0) + Chr(0)
 			.fFlags = Flags
 		End With
 
@@ -164,11 +164,11 @@ Module MyFil
 
 	End Sub
 
-	Public Sub File_Delete(ByRef file_a As String)
+	Public Sub File_Delete(ByRef FileName As String)
 
 		Dim source_files = System.IO.Directory.GetFiles(
-			System.IO.Path.GetDirectoryName(file_a),
-			System.IO.Path.GetFileName(file_a)
+			System.IO.Path.GetDirectoryName(FileName),
+			System.IO.Path.GetFileName(FileName)
 		)
 		For Each file In source_files
 			Try
@@ -179,16 +179,16 @@ Module MyFil
 
 	End Sub
 
-	Public Sub File_Rename(ByRef file_a As String,
-						   ByRef file_b As String,
+	Public Sub File_Rename(ByRef FileFrom As String,
+						   ByRef FileTo As String,
 						   Optional ByRef Flags As FILE_OPERATION_FLAG = FILE_OPERATION_FLAG.FOF_DEFAULT)
 
 		Dim Stru As SHFILEOPSTRUCT
 		With Stru
-			.hWnd = CType(m_Object.Handle.ToInt32(), IntPtr)
+			.hWnd = m_OwnerForm.Handle
 			.wFunc = FileFuncFlags.FO_RENAME
-			.pFrom = file_a + Chr(0) + Chr(0)
-			.pTo = file_b + Chr(0) + Chr(0)
+			.pFrom = FileFrom + Chr(0) + Chr(0)
+			.pTo = FileTo + Chr(0) + Chr(0)
 			.fFlags = Flags
 		End With
 
@@ -308,46 +308,46 @@ LB_ERR:
 	End Function
 
 
-	Public Function ReadFileGet_Byte(file_0 As Integer,
+	Public Function ReadFileGet_Byte(Fil As Integer,
 									 Data() As Byte) As Byte()
 
 		Dim Temp As Array = Data
-		FileGet(file_0, Temp)
+		FileGet(Fil, Temp)
 		Return Temp
 
 	End Function
 
-	Public Function ReadFileGet_Integer(file_0 As Integer, Data() As Integer) As Integer()
+	Public Function ReadFileGet_Integer(Fil As Integer, Data() As Integer) As Integer()
 
 		Dim Temp As Array = Data
-		FileGet(file_0, Temp)
+		FileGet(Fil, Temp)
 		Return Temp
 
 	End Function
 
-	Public Function ReadFileGet_Long(file_0 As Integer,
+	Public Function ReadFileGet_Long(Fil As Integer,
 									 Data() As Long) As Long()
 
 		Dim Temp As Array = Data
-		FileGet(file_0, Temp)
+		FileGet(Fil, Temp)
 		Return Temp
 
 	End Function
 
-	Public Function ReadFileGet_Decimal(file_0 As Integer,
+	Public Function ReadFileGet_Decimal(Fil As Integer,
 										Data() As Decimal) As Decimal()
 
 		Dim Temp As Array = Data
-		FileGet(file_0, Temp)
+		FileGet(Fil, Temp)
 		Return Temp
 
 	End Function
 
-	Public Function ReadFileGet_String(file_0 As Integer,
+	Public Function ReadFileGet_String(Fil As Integer,
 									   Data() As String) As String()
 
 		Dim Temp As Array = Data
-		FileGet(file_0, Temp)
+		FileGet(Fil, Temp)
 		Return Temp
 
 	End Function
@@ -590,7 +590,6 @@ LB_ERR:
 
 		Dim FilNew As Integer
 		Dim FilOld As Integer
-		Dim StrTmp As String
 
 		Dim Flaver() As String
 		Dim Oyaver() As String
@@ -598,7 +597,7 @@ LB_ERR:
 		Dim Indent As Integer
 
 		Dim Str As String
-		Dim Str2 As String
+		Dim NextStr As String
 		Dim Folder As String
 
 		Dim Symbol As String = "①②③④⑤⑥⑦⑧⑨⑩⑪⑫⑬⑭⑮⑯⑰⑱⑲⑳"
@@ -609,12 +608,12 @@ LB_ERR:
 		FilOld = OpenRead(FileName, ENUM_FILE_TYPE.TEXT)
 		File_Delete(RootFolder)
 
-		Str2 = LineInput(FilOld)
+		NextStr = LineInput(FilOld)
 
 		While Not EOF(FilOld)
-			Str = MyStr.Replaces(Str2, "\,:,/,*,?,"",<,>,|", "￥,：,／,＊,？,"",＜,＞,｜", ",")
+			Str = MyStr.Replaces(NextStr, "\,:,/,*,?,"",<,>,|", "￥,：,／,＊,？,"",＜,＞,｜", ",")
 
-			Str2 = LineInput(FilOld)
+			NextStr = LineInput(FilOld)
 
 			If Str = "" Then
 			ElseIf Left(Str, 2) = "／／" Then
@@ -650,7 +649,7 @@ LB_ERR:
 				Flaver(Indent) = MyArr.AddText(Flaver(Indent), Str, ",")
 
 				'==次のインデントが下がる場合はFile書き込み
-				If Get_Indent(Str2, vbTab) <= Indent OrElse UCase(Str2) = "END" Then
+				If Get_Indent(NextStr, vbTab) <= Indent OrElse UCase(NextStr) = "END" Then
 					FilNew = OpenWrite(Folder, ENUM_FILE_TYPE.TEXT)
 					PrintLine(FilNew, "ElementDummy..")
 					FileClose(FilNew)
@@ -900,12 +899,12 @@ END_PROC:
 		End Get
 	End Property
 
-	Property Object_Renamed() As Form
+	Property OwnerForm() As Form
 		Get
-			Object_Renamed = m_Object
+			OwnerForm = m_OwnerForm
 		End Get
 		Set(ByVal Frm As Form)
-			m_Object = Frm
+			m_OwnerForm = Frm
 		End Set
 	End Property
 
