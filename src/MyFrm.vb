@@ -10,7 +10,7 @@ Module MyFrm
     ''' When this holds one monitor or none, Window_MoveInScreen uses the primary screen. With more
     ''' than one, it uses MaxMultiMonitorX and MaxMultiMonitorY as the right and bottom limits.
     ''' </summary>
-    Public MultiMonitors As New Microsoft.VisualBasic.Collection
+    Public MultiMonitors As New Collection
     Public PrimaryMonitor As Long
     Public MaxMultiMonitorX As Long
     Public MaxMultiMonitorY As Long
@@ -87,15 +87,15 @@ Module MyFrm
     ''' <param name="Tx">移動後の左位置</param>
     ''' <param name="Ty">移動後の上位置</param>
     Public Sub Window_MoveInScreen(Obj As System.Windows.Forms.Form,
-                            Optional Tx As Integer = -2147483648,
-                            Optional Ty As Integer = -2147483648,
-                            Optional Tw As Integer = -2147483648,
-                            Optional Th As Integer = -2147483648)
+                            Optional Tx As Integer = Int32.MinValue,
+                            Optional Ty As Integer = Int32.MinValue,
+                            Optional Tw As Integer = Int32.MinValue,
+                            Optional Th As Integer = Int32.MinValue)
         Dim Rct As Drawing.Rectangle
         Dim MaxX As Integer
         Dim MaxY As Integer
-        ' Any WindowState other than Normal (value 0) leaves the window untouched.
-        If Obj.WindowState Then Exit Sub
+        ' Any WindowState other than Normal leaves the window untouched.
+        If Obj.WindowState <> FormWindowState.Normal Then Exit Sub
         With Obj
             ' Int32.MinValue is the "not given" marker, so the form's current value is kept
             ' instead.
@@ -157,7 +157,7 @@ Module MyFrm
         ' height saved in BackShade is restored. The caller must keep BackShade between calls.
         ' Example: Height 440, ClientSize.Height 400, HT 50 gives Height 90.
         Dim HT As Integer = ObjT.Height 'ﾒﾆｭｰの高さ
-        If Not (ObjS Is Nothing) Then HT += ObjS.Height 'ｽﾃｰﾀｽの高さを足す
+        If ObjS IsNot Nothing Then HT += ObjS.Height 'ｽﾃｰﾀｽの高さを足す
         With ObjF
             If .WindowState <> Windows.Forms.FormWindowState.Maximized Then
                 If .ClientSize.Height <> HT Then 'ﾒﾆｭｰｽﾃｰﾀｽ隠蔽状態
@@ -216,7 +216,7 @@ Module MyFrm
                 If Ret = 0 Then
                     Cls = ""
                 Else
-                    Cls = Microsoft.VisualBasic.Left(Cls, Ret - 1)
+                    Cls = Left(Cls, Ret - 1)
                 End If
             End If
         End If
@@ -229,7 +229,7 @@ Module MyFrm
     ''' <returns>ウィンドウハンドル</returns>
     Public Function Get_ChildWindowHandle(Cls As String) As Long
         Dim WinHnd As Integer
-        Dim LastHwnd As Integer
+        Dim ChildHwnd As Integer
         'ｳｨﾝﾄﾞｳ取得
         WinHnd = API.FindWindow(Cls, Nothing)
         If WinHnd = 0 Then
@@ -237,11 +237,11 @@ Module MyFrm
             Return 0
         Else
             'ウィンドウあればその子ウィンドウ取得
-            LastHwnd = API.GetWindow(WinHnd, API.WINDOW_GW.GW_CHILD)
-            If LastHwnd = 0 Then
+            ChildHwnd = API.GetWindow(WinHnd, API.WINDOW_GW.GW_CHILD)
+            If ChildHwnd = 0 Then
                 Return 0
             End If
-            Return LastHwnd
+            Return ChildHwnd
         End If
     End Function
     ''' <summary>
@@ -276,8 +276,7 @@ Module MyFrm
     Public Function EnumChildProc(hWnd As Integer) As Long
         ' Each call appends to the module-level ListhWnd. Returning 1 keeps the enumeration going.
         Call MyArr.AddInt(ListhWnd, hWnd)
-        Dim Rtn As Long = 1
-        Return Rtn
+        Return 1
     End Function
     ''' <summary>
     ''' ウィンドウハンドルリスト取得
@@ -410,10 +409,9 @@ Module MyFrm
         ' The buffer starts as nulls, so cutting at the first null yields the name, or "" when the
         ' call writes nothing.
         Dim Buf As String = New String(Chr(0), 512)
-        Dim ClassLength As Long
 
-        ClassLength = API.GetClassName(hWnd, Buf, Len(Buf))
-        Return Microsoft.VisualBasic.Left(Buf, InStr(Buf, vbNullChar) - 1)
+        Call API.GetClassName(hWnd, Buf, Len(Buf))
+        Return Left(Buf, InStr(Buf, vbNullChar) - 1)
     End Function
     ''' <summary>
     ''' 本家と違ってウィンドウはSubStringによる検索が行われます
@@ -430,7 +428,7 @@ Module MyFrm
         Dim Result As Integer = 0
         Dim Matchs() As String
         Dim MatchIndex() As Integer
-        Dim ClassName() As String
+        Dim Caption() As String
         Dim WindowName As String
         Dim Idx2 As Integer
         Dim Idx As Integer
@@ -442,7 +440,7 @@ Module MyFrm
         ' among sibling matches.
         Matchs = Split(Path, "\")
         ReDim MatchIndex(UBound(Matchs))
-        ReDim ClassName(UBound(Matchs))
+        ReDim Caption(UBound(Matchs))
 
         For Idx = 0 To UBound(Matchs)
             WindowName = MyStr.Get_StrEncloseRev(Matchs(Idx), "(", ")", 0)
@@ -453,9 +451,7 @@ Module MyFrm
             End If
             Matchs(Idx) = MyStr.StrExcludeEncloseRev(Matchs(Idx), "(", ")", 0)
             WindowName = MyStr.Get_StrEnclose(Matchs(Idx), "[", "]", 0, 1)
-            ' ClassName(Idx) holds the bracketed text and is compared with the window caption, not
-            ' the class.
-            ClassName(Idx) = WindowName
+            Caption(Idx) = WindowName
             Matchs(Idx) = MyStr.StrExcludeEnclose(Matchs(Idx), "[", "]", -1, 1)
         Next
 
@@ -467,8 +463,8 @@ Module MyFrm
                 If MyGetClassName(hList(Idx2)) Like Matchs(Idx) OrElse
                 MyGetClassName(hList(Idx2)) = Matchs(Idx) Then
                     'キャプション合致する？
-                    If ClassName(Idx) = "" OrElse
-                    MyGetWindowText(hList(Idx2)) = ClassName(Idx) Then
+                    If Caption(Idx) = "" OrElse
+                    MyGetWindowText(hList(Idx2)) = Caption(Idx) Then
                         '同じ型のｲﾝﾃﾞｯｸｽ
                         If Ci = MatchIndex(Idx) Then
                             hWnd = hList(Idx2)  '見つかったのでこの子のも親として
@@ -488,10 +484,9 @@ Module MyFrm
     End Function
     Public Function MyGetWindowText(hWnd As Integer) As String
         Dim Buf As String = New String(Chr(0), 512)
-        Dim ClassLength As Long
 
-        ClassLength = API.GetWindowText(hWnd, Buf, Len(Buf))
-        Return Microsoft.VisualBasic.Left(Buf, InStr(Buf, vbNullChar) - 1)
+        Call API.GetWindowText(hWnd, Buf, Len(Buf))
+        Return Left(Buf, InStr(Buf, vbNullChar) - 1)
     End Function
 
     ''' <summary>
