@@ -247,15 +247,15 @@ Module MySrt
 
                 ' -1 means no candidate yet in this pass, so the first unmarked string becomes
                 ' the start value, even when it is Nothing.
-                BigVal = Nothing
+                SmallVal = Nothing
                 SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     If Not AList(Cnt1) Then
                         ' With <, a later equal string replaces the earlier one, so among
                         ' duplicates the highest index comes first, in both directions.
-                        If SmallIXInit < 0 OrElse List(Cnt1) <= BigVal Then
+                        If SmallIXInit < 0 OrElse List(Cnt1) <= SmallVal Then
                             SmallIXInit = Cnt1
-                            BigVal = List(Cnt1)
+                            SmallVal = List(Cnt1)
                         End If
                     End If
                 Next
@@ -266,13 +266,13 @@ Module MySrt
         Else
             For ix As Integer = 0 To UBound(List, 1)
 
-                SmallVal = Nothing
+                BigVal = Nothing
                 SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     If Not AList(Cnt1) Then
-                        If SmallIXInit < 0 OrElse SmallVal <= List(Cnt1) Then
+                        If SmallIXInit < 0 OrElse BigVal <= List(Cnt1) Then
                             SmallIXInit = Cnt1
-                            SmallVal = List(Cnt1)
+                            BigVal = List(Cnt1)
                         End If
                     End If
                 Next
@@ -342,15 +342,15 @@ Module MySrt
     ''' </summary>
     Public Function Sort_String(ByVal List() As String, Dir As SortOrder) As String()
 
-        Dim f() As String = Nothing
-        Dim ff() As Integer
-        If IsNothing(List) Then Return f
-        ff = Get_SortString(List, Dir)
-        ReDim f(UBound(ff, 1))
-        For i As Integer = 0 To UBound(ff, 1)
-            f(i) = List(ff(i))
+        Dim Sorted() As String = Nothing
+        Dim Idx() As Integer
+        If IsNothing(List) Then Return Sorted
+        Idx = Get_SortString(List, Dir)
+        ReDim Sorted(UBound(Idx, 1))
+        For i As Integer = 0 To UBound(Idx, 1)
+            Sorted(i) = List(Idx(i))
         Next
-        Return f
+        Return Sorted
 
     End Function
 

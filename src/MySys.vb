@@ -22,11 +22,11 @@ Friend Module MySys
     '●Windows OSバージョン取得Ver2
     Public Function Windows_GetVersion(Optional ByRef Major As Integer = 0, Optional ByRef Minor As Integer = 0, Optional ByRef Build As Integer = 0, Optional ByRef Architecture As String = "") As String
         Dim bufGetVer As String = ""
-        Dim flgKukure As Boolean = False
+        Dim FlgRegErr As Boolean = False
         Dim KeyName As String = "SOFTWARE\Microsoft\Windows NT\CurrentVersion"
-        Dim int_Major As Integer = RegistryGet_DWORD(HKEY_LOCAL_MACHINE, KeyName, "CurrentMajorVersionNumber", flgKukure)
-        Dim int_Minor As Integer = RegistryGet_DWORD(HKEY_LOCAL_MACHINE, KeyName, "CurrentMinorVersionNumber", flgKukure)
-        Dim str_Build As String = RegistryGet_SZ(HKEY_LOCAL_MACHINE, KeyName, "CurrentBuild", flgKukure)
+        Dim int_Major As Integer = RegistryGet_DWORD(HKEY_LOCAL_MACHINE, KeyName, "CurrentMajorVersionNumber", FlgRegErr)
+        Dim int_Minor As Integer = RegistryGet_DWORD(HKEY_LOCAL_MACHINE, KeyName, "CurrentMinorVersionNumber", FlgRegErr)
+        Dim str_Build As String = RegistryGet_SZ(HKEY_LOCAL_MACHINE, KeyName, "CurrentBuild", FlgRegErr)
         ' CurrentMajorVersionNumber exists only on Windows 10 and later. When the read gives 0,
         ' the values come from Environment.OSVersion instead.
         If (int_Major <> 0) Then
@@ -68,7 +68,6 @@ Friend Module MySys
             Case Else
                 bufGetVer = "Windows Unknown"
         End Select
-        Dim wk_SP As String = Environment.OSVersion.ServicePack
         ' The result has the form "<name>(<arch>) Major.Minor.Build".
         Return bufGetVer & "(" & Architecture & ") " & Major & "." & Minor & "." & Build
     End Function
@@ -107,12 +106,12 @@ Friend Module MySys
     '.netframewrok　Ver4以降バージョン
     Public Function DotNetFramework_GetVersion() As String
         Dim Path As String = "SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full\"
-        Dim flgKukure As Boolean = False
+        Dim FlgRegErr As Boolean = False
         ' Release is the minimum build number for each framework version. The ranges below are
         ' contiguous, so any value of 378675 or more maps to a version.
-        Dim chkver As Integer = RegistryGet_DWORD(HKEY_LOCAL_MACHINE, Path, "Release", flgKukure) '.NET FrameWork バージョン
+        Dim chkver As Integer = RegistryGet_DWORD(HKEY_LOCAL_MACHINE, Path, "Release", FlgRegErr) '.NET FrameWork バージョン
         '4.5以降で有る事のチェック
-        If flgKukure = False Then
+        If FlgRegErr = False Then
             '4.5以降で有る場合
             Select Case chkver
                 Case Is >= 528040
