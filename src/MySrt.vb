@@ -55,7 +55,6 @@ Module MySrt
             BigVal = Integer.MinValue
             For ix As Integer = 0 To UBound(List, 1)
 
-                SmallVal = Integer.MaxValue
                 SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     ' Strict < means the lowest index wins among equal values, so ties stay in
@@ -75,7 +74,6 @@ Module MySrt
             SmallVal = Integer.MaxValue
             For ix As Integer = 0 To UBound(List, 1)
 
-                BigVal = Integer.MinValue
                 SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     ' Strict < keeps ties in original index order here too. When values repeat,
@@ -113,7 +111,6 @@ Module MySrt
             BigVal = Long.MinValue
             For ix As Integer = 0 To UBound(List, 1)
 
-                SmallVal = Long.MaxValue
                 SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse List(Cnt1) < SmallVal) Then
@@ -130,7 +127,6 @@ Module MySrt
             SmallVal = Long.MaxValue
             For ix As Integer = 0 To UBound(List, 1)
 
-                BigVal = Long.MinValue
                 SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse BigVal < List(Cnt1)) Then
@@ -165,7 +161,6 @@ Module MySrt
             BigVal = Double.MinValue
             For ix As Integer = 0 To UBound(List, 1)
 
-                SmallVal = Double.MaxValue
                 SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse List(Cnt1) < SmallVal) Then
@@ -182,7 +177,6 @@ Module MySrt
             SmallVal = Double.MaxValue
             For ix As Integer = 0 To UBound(List, 1)
 
-                BigVal = Double.MinValue
                 SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse BigVal < List(Cnt1)) Then
@@ -302,7 +296,6 @@ Module MySrt
             BigVal = Date.MinValue
             For ix As Integer = 0 To UBound(List, 1)
 
-                SmallVal = Date.MaxValue
                 SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse List(Cnt1) < SmallVal) Then
@@ -319,7 +312,6 @@ Module MySrt
             SmallVal = Date.MaxValue
             For ix As Integer = 0 To UBound(List, 1)
 
-                BigVal = Date.MinValue
                 SmallIXInit = -1
                 For Cnt1 As Integer = 0 To UBound(List, 1)
                     If Not AList(Cnt1) AndAlso (SmallIXInit < 0 OrElse BigVal < List(Cnt1)) Then
