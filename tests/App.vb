@@ -84,9 +84,12 @@ Friend Class App
         Return IO.Path.Combine(Dir, "xdg-open.got")
     End Function
 
-    ''' <summary>What the recording xdg-open has been handed, once it has been handed something.</summary>
+    ''' <summary>What the recording xdg-open has been handed, once its whole line is written.</summary>
     Public Shared Function Handed(Got As String) As String
-        Return Wait(Function() If(IO.File.Exists(Got), IO.File.ReadAllText(Got), Nothing), 10, "xdg-open").Trim()
+        Return Wait(Function()
+                        Dim Text As String = If(IO.File.Exists(Got), IO.File.ReadAllText(Got), "")
+                        Return If(Text.EndsWith(vbLf), Text, Nothing)
+                    End Function, 10, "xdg-open").Trim()
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
